@@ -116,7 +116,7 @@ Public Class Form1
         ' Size in kB, rounded, e.g. 1536 bytes gives 2.
         osize = Math.Round(vkk.Size / 1024, 0)
         oFolder = vkk.Path
-        oFolder = Strings.Left(oFolder, InStrRev(oFolder, "\"))
+        oFolder = Strings.Left(oFolder, InStrRev(oFolder, IO.Path.DirectorySeparatorChar))
 
         objFolder = objShell.NameSpace(oFolder)
 
@@ -129,7 +129,7 @@ Public Class Form1
             Next
             For Each ObjCurItem In objFolder.Items
                 For i = 8 To 8
-                    If i = 8 Then
+                    If i = 8 AndAlso ObjCurItem.Path = vkk.Path Then
                         oStr = objFolder.GetDetailsOf(ObjCurItem, 8)
                     End If
                 Next
