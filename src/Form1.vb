@@ -29,12 +29,12 @@ Public Class Form1
 
         Dim MyFiles As Array
         'Assign the files to an array. 
-        MyFiles = e.Data.GetData(DataFormats.FileDrop)
+        MyFiles = e.Data?.GetData(DataFormats.FileDrop)
         'Loop through the array and add the files to the list. 
         Dim i As Long
-        ' Only a single dropped item is accepted. If it is not a folder, GetFolder throws, no
-        ' folders are listed, and the total reported stays 0.
-        If MyFiles.Length <> 1 Then
+        ' Only a single dropped item is accepted; dropped text gives no files (and Mono no data). If
+        ' it is not a folder, GetFolder throws, no folders are listed, and the total reported stays 0.
+        If MyFiles Is Nothing OrElse MyFiles.Length <> 1 Then
             MsgBox("Bitte nur ein Element auf die Oberfläche ziehen!")
         Else
             Try
@@ -98,9 +98,13 @@ Public Class Form1
             Dim oFolder As Scripting.Folder
             Dim oFile As Scripting.File
             oFolder = fs.GetFolder(lbAllFolders.Items(i))
-            For Each oFile In oFolder.Files
-                oColl.Add(oFile.Path)
-            Next
+            Try
+                For Each oFile In oFolder.Files
+                    oColl.Add(oFile.Path)
+                Next
+            Catch ex As Exception
+                ' An unreadable folder's files can't be listed; the other folders' still are.
+            End Try
         Next
     End Function
 
@@ -145,9 +149,13 @@ Public Class Form1
         For Each sfolder In root.SubFolders
             lbAllFolders.Items.Add(sfolder.Path)
             ' The caller adds the root before this is called.
-            If sfolder.SubFolders.Count > 0 Then
-                allFolders(sfolder)
-            End If
+            Try
+                If sfolder.SubFolders.Count > 0 Then
+                    allFolders(sfolder)
+                End If
+            Catch ex As Exception
+                ' An unreadable subfolder is passed over, and the walk goes on with the next.
+            End Try
         Next
     End Function
 
@@ -158,8 +166,11 @@ Public Class Form1
         Dim fstw As System.IO.FileStream
         Dim hSteel As Byte()
         fstw = New System.IO.FileStream(oPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read, 8192)
-        sha1Obj.ComputeHash(fstw)
-        fstw.Close()
+        Try
+            sha1Obj.ComputeHash(fstw)
+        Finally
+            fstw.Close()
+        End Try
         hSteel = sha1Obj.Hash
         Dim i As Integer
         For i = 0 To hSteel.Length - 1

@@ -8,6 +8,8 @@ Public Class DropTests
     Private ReadOnly list As ListView
     Private ReadOnly messages As New List(Of String)
 
+    Private Declare Function seteuid Lib "libc" (ByVal euid As Integer) As Integer
+
     Public Sub New()
         Directory.CreateDirectory(root)
         form.Show()
@@ -19,13 +21,17 @@ Public Class DropTests
         Directory.Delete(root, True)
     End Sub
 
-    Private Function Raise(ByVal handler As String, ByVal ParamArray paths As String()) As DragEventArgs
-        Dim args As New DragEventArgs(New DataObject(DataFormats.FileDrop, paths), 0, 0, 0, DragDropEffects.All, DragDropEffects.None)
+    Private Shared Function FileDrop(ByVal ParamArray paths As String()) As DataObject
+        Return New DataObject(DataFormats.FileDrop, paths)
+    End Function
+
+    Private Function Raise(ByVal handler As String, ByVal data As IDataObject) As DragEventArgs
+        Dim args As New DragEventArgs(data, 0, 0, 0, DragDropEffects.All, DragDropEffects.None)
         GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(list, {args})
         Return args
     End Function
 
-    Private Sub Drop(ByVal ParamArray paths As String())
+    Private Sub Drop(ByVal data As IDataObject)
         Using timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick,
                 Sub()
@@ -35,7 +41,7 @@ Public Class DropTests
                     box.Close()
                 End Sub
             timer.Start()
-            Raise("OnDragDrop", paths)
+            Raise("OnDragDrop", data)
         End Using
     End Sub
 
@@ -54,7 +60,7 @@ Public Class DropTests
 
     <Fact>
     Public Sub DraggingOntoTheListIsAccepted()
-        Assert.Equal(DragDropEffects.All, Raise("OnDragEnter", root).Effect)
+        Assert.Equal(DragDropEffects.All, Raise("OnDragEnter", FileDrop(root)).Effect)
     End Sub
 
     <Fact>
@@ -66,7 +72,7 @@ Public Class DropTests
         Dim red = {False, False, True, False, True}
         Process.Start("chown", "nobody " & files(3)).WaitForExit()
 
-        Drop(root)
+        Drop(FileDrop(root))
 
         Assert.Equal(files, list.Items.Cast(Of ListViewItem)().Select(Function(item) item.Text))
         For i = 0 To files.Length - 1
@@ -83,14 +89,41 @@ Public Class DropTests
     Public Sub WrongDropsListNothing()
         Dim file = MakeFile("a.bin", 2048, 3)
 
-        Drop(root, file)
+        Drop(FileDrop(root, file))
         Assert.Equal({"Bitte nur ein Element auf die Oberfläche ziehen!",
                       "Wenn Sie alle doppelten Dateien löschen können Sie 0 kB freigeben!"}, messages)
         messages.Clear()
 
-        Drop(file)
+        Drop(FileDrop(file))
         Assert.Equal({"Wenn Sie alle doppelten Dateien löschen können Sie 0 kB freigeben!"}, messages)
         Assert.Empty(list.Items)
+
+        ' Dropped text: Mono's drag and drop hands no data for it.
+        For Each dropped In {New DataObject(DataFormats.Text, root), Nothing}
+            messages.Clear()
+            Drop(dropped)
+            Assert.Equal({"Bitte nur ein Element auf die Oberfläche ziehen!",
+                          "Wenn Sie alle doppelten Dateien löschen können Sie 0 kB freigeben!"}, messages)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub UnreadableSubfolderIsPassedOverAndTheWalkGoesOn()
+        Dim files = {MakeFile("a.bin", 2048, 3), MakeFile("d/e.bin", 2048, 3)}
+        MakeFile("b/c.bin", 2048, 3)
+        Process.Start("chmod", "000 " & Path.Combine(root, "b")).WaitForExit()
+
+        ' As an ordinary user: root reads every folder.
+        seteuid(65534)
+        Try
+            Drop(FileDrop(root))
+        Finally
+            seteuid(0)
+        End Try
+
+        Assert.Equal(files, list.Items.Cast(Of ListViewItem)().Select(Function(item) item.Text))
+        Assert.Equal(Drawing.Color.Red, list.Items(1).ForeColor)
+        Assert.Equal({"Wenn Sie alle doppelten Dateien löschen können Sie 2 kB freigeben!"}, messages)
     End Sub
 
 End Class
