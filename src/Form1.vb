@@ -114,12 +114,12 @@ Public Class Form1
         Dim oFolder As String
         Dim ObjCurItem As Object
         Dim i As Integer
-        Dim vkk As Scripting.File
+        Dim objFile As Scripting.File
         Dim fso As New Scripting.FileSystemObject
-        vkk = fso.GetFile(ofile)
+        objFile = fso.GetFile(ofile)
         ' Size in kB, rounded, e.g. 1536 bytes gives 2.
-        osize = Math.Round(vkk.Size / 1024, 0)
-        oFolder = vkk.Path
+        osize = Math.Round(objFile.Size / 1024, 0)
+        oFolder = objFile.Path
         oFolder = Strings.Left(oFolder, InStrRev(oFolder, IO.Path.DirectorySeparatorChar))
 
         objFolder = objShell.NameSpace(oFolder)
@@ -133,7 +133,7 @@ Public Class Form1
             Next
             For Each ObjCurItem In objFolder.Items
                 For i = 8 To 8
-                    If i = 8 AndAlso ObjCurItem.Path = vkk.Path Then
+                    If i = 8 AndAlso ObjCurItem.Path = objFile.Path Then
                         oStr = objFolder.GetDetailsOf(ObjCurItem, 8)
                     End If
                 Next
