@@ -163,18 +163,18 @@ Public Class Form1
         Dim sha1Obj As New System.Security.Cryptography.SHA1CryptoServiceProvider
         Dim oFullHash As String = ""
         Dim hHex As String = ""
-        Dim fstw As System.IO.FileStream
-        Dim hSteel As Byte()
-        fstw = New System.IO.FileStream(oPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read, 8192)
+        Dim oStream As System.IO.FileStream
+        Dim hashBytes As Byte()
+        oStream = New System.IO.FileStream(oPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read, 8192)
         Try
-            sha1Obj.ComputeHash(fstw)
+            sha1Obj.ComputeHash(oStream)
         Finally
-            fstw.Close()
+            oStream.Close()
         End Try
-        hSteel = sha1Obj.Hash
+        hashBytes = sha1Obj.Hash
         Dim i As Integer
-        For i = 0 To hSteel.Length - 1
-            hHex = Hex(hSteel(i))
+        For i = 0 To hashBytes.Length - 1
+            hHex = Hex(hashBytes(i))
             'Eine Stelle dann Null
             If Len(hHex) = 1 Then
                 hHex = "0" & hHex
